@@ -263,6 +263,7 @@ Public Class frm_Main
         Dim CBMsequencecount As Integer = 0
         Try
             Dim lstFiles() As String = IO.Directory.GetFiles(dataPath, "*.jpg")
+            Array.Sort(lstFiles)
             Dim newFile As String
             lst_Batch.Items.Clear()
             For Each CurFile As String In lstFiles

@@ -143,7 +143,7 @@ Public Class WavFileForIO
         ' bytes gives 1000.
         If myDataSize > size - 44 Then myDataSize = CInt(size - 44)
         ' read data
-        Dim data(myDataSize) As Byte
+        Dim data(myDataSize - 1) As Byte
         Try
             reader.Read(data, 0, myDataSize)
             myData = data.Clone()
@@ -169,7 +169,8 @@ Public Class WavFileForIO
                     Return 0
                 End If
             Case 16
-                datapos = channel * BlockAlign + myChannels * BlockAlign * SampleNumber + 1
+                ' BlockAlign is the size of one sample of all channels, e.g. 4 for 16-bit stereo.
+                datapos = channel * 2 + BlockAlign * SampleNumber + 1
                 If datapos < myData.Length Then
                     ' Takes only the high byte of the little-endian 16-bit sample and flips its
                     ' top bit, turning signed into unsigned 8-bit: 0xFF (-1) gives 127, 0x00 gives
