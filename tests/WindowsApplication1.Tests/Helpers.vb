@@ -65,24 +65,40 @@ Module Helpers
         Return bmp
     End Function
 
-    ''' <summary>Types fileName into the next file dialog and accepts it.</summary>
-    Sub AnswerNextDialog(fileName As String)
+    ''' <summary>
+    ''' Types fileName, unless it is Nothing, into the next file dialog and accepts it, then answers
+    ''' each dialog after it with the button named in press, in turn. Returns what each answered
+    ''' message box said, which Mono's message box keeps in msgbox_text.
+    ''' </summary>
+    Function AnswerNextDialog(fileName As String, ParamArray press As String()) As List(Of String)
+        Dim answers As New Queue(Of String)(If(fileName Is Nothing, press, New String() {Nothing}.Concat(press)))
+        Dim said As New List(Of String)
+        Dim answered As Form = Nothing
         Dim t As New Timer With {.Interval = 100}
         AddHandler t.Tick,
             Sub()
                 For Each dialog As Form In Application.OpenForms
-                    If dialog.Modal And dialog.AcceptButton IsNot Nothing Then
-                        t.Stop()
-                        For Each box As Control In dialog.Controls
-                            If box.GetType() Is GetType(ComboBox) AndAlso CType(box, ComboBox).DropDownStyle = ComboBoxStyle.DropDown Then box.Text = fileName
-                        Next
-                        dialog.AcceptButton.PerformClick()
+                    If dialog.Modal And dialog.AcceptButton IsNot Nothing And dialog IsNot answered Then
+                        answered = dialog
+                        Dim name As String = answers.Dequeue()
+                        If answers.Count = 0 Then t.Stop()
+                        Dim message As FieldInfo = dialog.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                        If message IsNot Nothing Then said.Add(CStr(message.GetValue(dialog)))
+                        If name Is Nothing Then
+                            For Each box As Control In dialog.Controls
+                                If box.GetType() Is GetType(ComboBox) AndAlso CType(box, ComboBox).DropDownStyle = ComboBoxStyle.DropDown Then box.Text = fileName
+                            Next
+                            dialog.AcceptButton.PerformClick()
+                        Else
+                            dialog.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text = name)?.PerformClick()
+                        End If
                         Exit For
                     End If
                 Next
             End Sub
         t.Start()
-    End Sub
+        Return said
+    End Function
 
     Function CountColor(img As Image, c As Color) As Integer
         Dim bmp As New Bitmap(img)

@@ -16,6 +16,18 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub Exit_ClosesTheWindowOnlyWhenAnsweredYes()
+        Using main As frm_Main = StartMain()
+            AnswerNextDialog(Nothing, "No")
+            main.toolstrip_Exit.PerformClick()
+            Assert.True(main.Visible)
+            AnswerNextDialog(Nothing, "Yes")
+            main.toolstrip_Exit.PerformClick()
+            Assert.True(main.IsDisposed)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LoadVideo_ListsItsFramesInFrameOrder()
         Using main As frm_Main = StartMain()
             SetDataPath(main, NewFolder("video"))
@@ -28,6 +40,22 @@ Public Class MainFormTests
             For i As Integer = 0 To 15
                 Assert.EndsWith(String.Format("frame_{0:000000}.jpg", i + 1), CStr(main.lst_Batch.Items(i)))
             Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LoadVideo_Cancel_KeepsTheFilesInTheDataFolder()
+        Using main As frm_Main = StartMain()
+            Dim folder As String = NewFolder("kept")
+            Directory.CreateDirectory(folder)
+            Dim kept As String = Path.Combine(folder, "frame_000001.jpg")
+            Frame(0, 8, 8).Save(kept)
+            SetDataPath(main, folder)
+            Dim said As List(Of String) = AnswerNextDialog(kept, "Cancel")
+            main.toolstrip_LoadVideo.PerformClick()
+            Assert.StartsWith("You are about to delete the files in path:", Assert.Single(said))
+            Assert.True(File.Exists(kept))
+            Assert.Empty(main.lst_Batch.Items)
         End Using
     End Sub
 
@@ -149,6 +177,24 @@ Public Class MainFormTests
                             Assert.Equal(expected.ToArgb(), shown.GetPixel((slot Mod 16) * 9 + x, (slot \ 16) * 9 + row).ToArgb())
                         Next
                     Next
+                Next
+            Next
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Browse_RefusesOtherSizes_AndKeepsTheCodebook()
+        Using main As frm_Main = StartMain()
+            Dim before As Bitmap = main.pic_Codebook.Image
+            Dim file As String = Path.Combine(Work, "charset1000.bin")
+            IO.File.WriteAllBytes(file, Enumerable.Repeat(CByte(&H3C), 1000).ToArray())
+            Dim said As List(Of String) = AnswerNextDialog(file, "OK")
+            main.btn_BrowseForBIN.PerformClick()
+            Assert.Equal("sorry, BIN format not suported (must be exactly 2K, 4K or 8K)", Assert.Single(said))
+            Dim shown As Bitmap = main.pic_Codebook.Image
+            For y As Integer = 0 To before.Height - 1
+                For x As Integer = 0 To before.Width - 1
+                    Assert.Equal(before.GetPixel(x, y).ToArgb(), shown.GetPixel(x, y).ToArgb())
                 Next
             Next
         End Using
