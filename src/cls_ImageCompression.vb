@@ -144,8 +144,8 @@ Public Class cls_ImageCompression
         ' Count each distinct pattern. The first slot holding a pattern takes the count of all its
         ' copies, including itself. Later copies keep 0 because they are already marked.
         ' Codebook_match and Codebook_cnt must have been reset by ImageRAW_generate first.
-        For i = 0 To max_tiles - 1
-            For j = 0 To max_tiles - 1
+        For i = 0 To Image_RAWsize - 1
+            For j = 0 To Image_RAWsize - 1
                 equal = True
                 For k = 0 To 7
                     If Codebook_RAW(i, k) <> Codebook_RAW(j, k) Then equal = False

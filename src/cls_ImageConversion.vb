@@ -12,6 +12,7 @@ Public Class cls_ImageConversion
         Dim g As Graphics = Graphics.FromImage(NewBMP)
         g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
         g.DrawImage(bmp, 0, 0, width, height)
+        g.Dispose()
         Return NewBMP
     End Function
 
@@ -32,27 +33,30 @@ Public Class cls_ImageConversion
 
         bmpData = bmp.LockBits(Rectangle, Imaging.ImageLockMode.ReadWrite, PixelFormat)
         pointer = bmpData.Scan0
-        x = bmp.Width * bmp.Height * 3
+        x = bmpData.Stride * bmp.Height
 
         Dim rgbValues(x - 1) As Byte
 
         System.Runtime.InteropServices.Marshal.Copy(pointer, rgbValues, 0, x)
 
-        For Counter As Integer = 0 To rgbValues.Length - 1 Step 3
-            ' Rec. 601 luma weights. The sum stays within 0..255, e.g. pure red gives 76.245,
-            ' stored as 76.
-            Average = rgbValues(Counter + 2) * 0.299 + rgbValues(Counter + 1) * 0.587 + rgbValues(Counter + 0) * 0.114
-            KillByte = Convert.ToByte(Average)
-            If invert = True Then
-                rgbValues(Counter + 2) = 255 - KillByte
-                rgbValues(Counter + 1) = 255 - KillByte
-                rgbValues(Counter + 0) = 255 - KillByte
-            Else
-                rgbValues(Counter + 2) = KillByte
-                rgbValues(Counter + 1) = KillByte
-                rgbValues(Counter + 0) = KillByte
-            End If
+        ' Each row is padded to whole 4-byte words, so the pixels of row y start at y * Stride.
+        For y As Integer = 0 To bmp.Height - 1
+            For Counter As Integer = y * bmpData.Stride To y * bmpData.Stride + bmp.Width * 3 - 1 Step 3
+                ' Rec. 601 luma weights. The sum stays within 0..255, e.g. pure red gives 76.245,
+                ' stored as 76.
+                Average = rgbValues(Counter + 2) * 0.299 + rgbValues(Counter + 1) * 0.587 + rgbValues(Counter + 0) * 0.114
+                KillByte = Convert.ToByte(Average)
+                If invert = True Then
+                    rgbValues(Counter + 2) = 255 - KillByte
+                    rgbValues(Counter + 1) = 255 - KillByte
+                    rgbValues(Counter + 0) = 255 - KillByte
+                Else
+                    rgbValues(Counter + 2) = KillByte
+                    rgbValues(Counter + 1) = KillByte
+                    rgbValues(Counter + 0) = KillByte
+                End If
 
+            Next
         Next
 
         System.Runtime.InteropServices.Marshal.Copy(rgbValues, 0, pointer, x)
@@ -81,7 +85,7 @@ Public Class cls_ImageConversion
 
         bmpData = bmp.LockBits(Rectangle, Imaging.ImageLockMode.ReadWrite, PixelFormat)
         pointer = bmpData.Scan0
-        x = bmp.Width * bmp.Height * 3
+        x = bmpData.Stride * bmp.Height
 
         Dim rgbValues(x - 1) As Byte
 
@@ -117,12 +121,14 @@ Public Class cls_ImageConversion
                 End If
                 If y + 1 <= bmp.Height - 1 Then
                     ' Same column one row down. The bottom row passes no error.
-                    bottom = center + 3 * bmp.Width
+                    bottom = center + bmpData.Stride
                     If xx - 1 >= 0 Then rgbValues(bottom - 3) = AddError(rgbValues(bottom - 3), 3 * [error])
                     rgbValues(bottom) = AddError(rgbValues(bottom), 5 * [error])
                     If xx + 1 <= bmp.Width - 1 Then rgbValues(bottom + 3) = AddError(rgbValues(bottom + 3), 1 * [error])
                 End If
             Next
+            ' Skips the padding at the end of the row.
+            center = center + bmpData.Stride - 3 * bmp.Width
         Next
         System.Runtime.InteropServices.Marshal.Copy(rgbValues, 0, pointer, x)
         bmp.UnlockBits(bmpData)
@@ -140,7 +146,7 @@ Public Class cls_ImageConversion
         Dim Threshold8x8 As Integer() = {1, 49, 13, 61, 4, 52, 16, 64, 33, 17, 45, _
                   29, 36, 20, 48, 32, 9, 57, 5, 53, 12, 60, 8, 56, 41, _
                   25, 37, 21, 44, 28, 40, 24, 3, 51, 15, 63, 2, 50, 14, _
-                  63, 35, 19, 47, 31, 34, 18, 46, 30, 11, 59, 7, 55, _
+                  62, 35, 19, 47, 31, 34, 18, 46, 30, 11, 59, 7, 55, _
                   10, 58, 6, 54, 43, 27, 39, 23, 42, 26, 38, 22}
 
         bmp = ToGrayscale(bmp, invert)
@@ -155,7 +161,7 @@ Public Class cls_ImageConversion
         Dim Rectangle As Rectangle = New Rectangle(0, 0, bmp.Width, bmp.Height)
         bmpData = bmp.LockBits(Rectangle, Imaging.ImageLockMode.ReadWrite, PixelFormat)
         pointer = bmpData.Scan0
-        x = bmp.Width * bmp.Height * 3
+        x = bmpData.Stride * bmp.Height
         Dim rgbValues(x - 1) As Byte
         ' Equals Brightness. It must be 0..255 or the Byte assignment throws.
         threshold = 1 + (Brightness - 1)
@@ -194,6 +200,8 @@ Public Class cls_ImageConversion
                 End If
                 PixelCounter += 3
             Next
+            ' Skips the padding at the end of the row.
+            PixelCounter += bmpData.Stride - bmp.Width * 3
         Next
 
         System.Runtime.InteropServices.Marshal.Copy(rgbValues, 0, pointer, x)
@@ -212,7 +220,7 @@ Public Class cls_ImageConversion
 
         bmpData = bmp.LockBits(Rectangle, Imaging.ImageLockMode.ReadWrite, PixelFormat)
         Dim pointer As System.IntPtr = bmpData.Scan0
-        x = bmp.Width * bmp.Height * 3
+        x = bmpData.Stride * bmp.Height
         Dim rgbValues(x - 1) As Byte
         ' Equals Brightness, 0..255. A value of 0 turns every pixel white.
         threshold = 1 + (Brightness - 1)
@@ -234,6 +242,8 @@ Public Class cls_ImageConversion
                 End If
                 Pixelcounter += 3
             Next
+            ' Skips the padding at the end of the row.
+            Pixelcounter += bmpData.Stride - bmp.Width * 3
         Next
         System.Runtime.InteropServices.Marshal.Copy(rgbValues, 0, pointer, x)
         bmp.UnlockBits(bmpData)
@@ -276,6 +286,8 @@ Public Class cls_ImageConversion
         Dim bmResult As Bitmap = New Bitmap(w, h)
         Dim g As Graphics = Graphics.FromImage(bmResult)
         g.DrawImage(bmp, bounds, 0, 0, w, h, GraphicsUnit.Pixel, attributes)
+        g.Dispose()
+        attributes.Dispose()
         Return bmResult
     End Function
 

@@ -100,6 +100,8 @@ Public Class frm_Main
 
     Private Sub ListBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lst_Batch.SelectedIndexChanged
         'Every time the user selects another bitmap, this event will be excuted. This will create the preview
+        ' Clearing the list fires this too, with no item selected.
+        If lst_Batch.SelectedItem Is Nothing Then Exit Sub
         Load_image(dataPath & "\" & lst_Batch.SelectedItem, True)
     End Sub
 
@@ -109,7 +111,8 @@ Public Class frm_Main
         lbl_Filename.Text = "File: " & Path.GetFileNameWithoutExtension(fpath)
 
         Dim fnew As New System.IO.FileStream(fpath, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-        SourceImage = System.Drawing.Bitmap.FromStream(fnew)
+        ' A copy, because a bitmap read from a stream needs that stream open as long as it is used.
+        SourceImage = New Bitmap(System.Drawing.Bitmap.FromStream(fnew))
         fnew.Close()
 
         ' Adjustments always start from SourceImage, the unadjusted frame, so repeated changes do
@@ -320,9 +323,15 @@ Public Class frm_Main
                             File.Delete(strFile)
                         Catch
                             MsgBox("Well that didn't help..., closing application", MsgBoxStyle.OkOnly, "Delete error")
-                            ' Close goes through the exit confirmation in Form1_FormClosing.
+                            ' Close goes through the exit confirmation in Form1_FormClosing. Declined or
+                            ' not, the load stops here.
                             Me.Close()
+                            Cursor = Cursors.Default
+                            Exit Sub
                         End Try
+                    Else
+                        Cursor = Cursors.Default
+                        Exit Sub
                     End If
                 End Try
             Next
@@ -350,6 +359,7 @@ Public Class frm_Main
         ' encoder writes its progress.
         txt_FFMPEG_output.Text = txt_FFMPEG_output.Text & SplitVideo.StandardError.ReadToEnd()
         txt_FFMPEG_output.Update()
+        SplitVideo.Dispose()
         Show_filenames_in_selected_folder()
 
 

@@ -116,41 +116,42 @@ Public Class WavFileForIO
         If myPath.Length = 0 Then Return False
         If Not File.Exists(myPath) Then Return False
         Dim info As New IO.FileInfo(myPath)
-        Dim reader As IO.FileStream = info.OpenRead()
-        Dim size As Long = reader.Length
-        ' Files shorter than the 44-byte header are rejected before any field is parsed.
-        If size < 44 Then Return False
-        ' read header
-        Dim header(43) As Byte
-        Try
-            reader.Read(header, 0, 44)
-            myHeader = header
-            ' The fixed offsets assume a 16-byte fmt chunk directly followed by the data chunk, as
-            ' in the canonical layout.
-            myFormat = BitConverter.ToInt16(header, 20)
-            myChannels = BitConverter.ToInt16(header, 22)
-            mySampleRate = BitConverter.ToInt32(header, 24)
-            myByteRate = BitConverter.ToInt32(header, 28)
-            myBlockAlign = BitConverter.ToInt16(header, 32)
-            myBitsPerSample = BitConverter.ToInt16(header, 34)
-            myDataSize = BitConverter.ToInt32(header, 40)
-        Catch ex As Exception
-            Return False
-        End Try
-        If myDataSize = 0 Then Return False
-        If myDataSize < 0 Then Return False
-        ' Clamps a declared size larger than the file, e.g. a 1044-byte file claiming 2000 data
-        ' bytes gives 1000.
-        If myDataSize > size - 44 Then myDataSize = CInt(size - 44)
-        ' read data
-        Dim data(myDataSize - 1) As Byte
-        Try
-            reader.Read(data, 0, myDataSize)
-            myData = data.Clone()
-        Catch ex As Exception
-            Return False
-        End Try
-        Return True
+        Using reader As IO.FileStream = info.OpenRead()
+            Dim size As Long = reader.Length
+            ' Files shorter than the 44-byte header are rejected before any field is parsed.
+            If size < 44 Then Return False
+            ' read header
+            Dim header(43) As Byte
+            Try
+                reader.Read(header, 0, 44)
+                myHeader = header
+                ' The fixed offsets assume a 16-byte fmt chunk directly followed by the data chunk, as
+                ' in the canonical layout.
+                myFormat = BitConverter.ToInt16(header, 20)
+                myChannels = BitConverter.ToInt16(header, 22)
+                mySampleRate = BitConverter.ToInt32(header, 24)
+                myByteRate = BitConverter.ToInt32(header, 28)
+                myBlockAlign = BitConverter.ToInt16(header, 32)
+                myBitsPerSample = BitConverter.ToInt16(header, 34)
+                myDataSize = BitConverter.ToInt32(header, 40)
+            Catch ex As Exception
+                Return False
+            End Try
+            If myDataSize = 0 Then Return False
+            If myDataSize < 0 Then Return False
+            ' Clamps a declared size larger than the file, e.g. a 1044-byte file claiming 2000 data
+            ' bytes gives 1000.
+            If myDataSize > size - 44 Then myDataSize = CInt(size - 44)
+            ' read data
+            Dim data(myDataSize - 1) As Byte
+            Try
+                reader.Read(data, 0, myDataSize)
+                myData = data.Clone()
+            Catch ex As Exception
+                Return False
+            End Try
+            Return True
+        End Using
     End Function
 
     ''' <summary>

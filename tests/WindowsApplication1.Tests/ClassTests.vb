@@ -54,6 +54,22 @@ Public Class ClassTests
     End Sub
 
     <Fact>
+    Public Sub Conversions_SkipThePaddingAtTheEndOfEachRow()
+        ' A row of 24-bit data is padded to whole 4-byte words: 5 pixels take 16 bytes, not 15.
+        Dim conversion As New cls_ImageConversion
+        Assert.Equal(15, CountColor(conversion.ToGrayscale(Frame(200, 5, 3), False), Color.FromArgb(200, 200, 200)))
+        Assert.Equal(15, CountColor(conversion.ToBW_nodither(Frame(200, 5, 3), 128, False), Color.White))
+        Assert.Equal(15, CountColor(conversion.ToBW_floydSteinberg(Frame(255, 5, 3), 16, False), Color.White))
+        Dim wide As Bitmap = conversion.ToBW_Bayer(Frame(101, 8, 8), 1, 210, False)
+        Dim narrow As Bitmap = conversion.ToBW_Bayer(Frame(101, 5, 8), 1, 210, False)
+        For y As Integer = 0 To 7
+            For x As Integer = 0 To 4
+                Assert.Equal(wide.GetPixel(x, y), narrow.GetPixel(x, y))
+            Next
+        Next
+    End Sub
+
+    <Fact>
     Public Sub WavFile_SavesReadsAndGivesSampleBytes()
         Directory.CreateDirectory(Work)
         ' 16-bit stereo: two samples of left and right.

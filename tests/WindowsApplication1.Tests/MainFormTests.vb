@@ -44,7 +44,7 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
-    Public Sub LoadVideo_Cancel_KeepsTheFilesInTheDataFolder()
+    Public Sub LoadVideo_Cancel_OrAFileThatWontDelete_KeepsTheFilesAndExtractsNothing()
         Using main As frm_Main = StartMain()
             Dim folder As String = NewFolder("kept")
             Directory.CreateDirectory(folder)
@@ -56,6 +56,20 @@ Public Class MainFormTests
             Assert.StartsWith("You are about to delete the files in path:", Assert.Single(said))
             Assert.True(File.Exists(kept))
             Assert.Empty(main.lst_Batch.Items)
+
+            ' An immutable file stands for one that is open elsewhere. Retry fails again and the
+            ' exit is declined.
+            Process.Start("chattr", "+i " & kept).WaitForExit()
+            Try
+                said = AnswerNextDialog(Path.Combine(Application.StartupPath, "c64.bin"), "OK", "Retry", "OK", "No")
+                main.toolstrip_LoadVideo.PerformClick()
+                Assert.Equal("Are you sure you want to exit?", said.Last())
+                Assert.True(main.Visible)
+                Assert.Equal("", main.txt_FFMPEG_output.Text)
+                Assert.Empty(main.lst_Batch.Items)
+            Finally
+                Process.Start("chattr", "-i " & kept).WaitForExit()
+            End Try
         End Using
     End Sub
 
@@ -68,6 +82,9 @@ Public Class MainFormTests
             Assert.Equal(3 * 64, CountColor(main.pic_BW.Image, Color.White))
             Assert.Equal(3 * 64, CountColor(main.pic_Final.Image, Color.White))
             Assert.Equal("3 tiles changed", main.lbl_TilesChanged.Text)
+            ' Clearing the list for the next video leaves no item selected, as this does.
+            main.lst_Batch.SelectedIndex = -1
+            Assert.Equal("File: frame_000001", main.lbl_Filename.Text)
         End Using
     End Sub
 
