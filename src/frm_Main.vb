@@ -24,7 +24,7 @@ Public Class frm_Main
     Dim pixelcolor As Color = Color.White
     Dim backgroundcolor As Color = Color.Black
 
-    Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frm_Main_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
 
         'Set some output parameters
@@ -54,7 +54,7 @@ Public Class frm_Main
 
     End Sub
 
-    Private Sub Form1_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub frm_Main_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
         If MessageBox.Show("Are you sure you want to exit?", "Exit program?", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
             ' Settings are saved only when the exit is confirmed.
             My.Settings.Save()
@@ -98,7 +98,7 @@ Public Class frm_Main
 
     End Sub
 
-    Private Sub ListBox1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lst_Batch.SelectedIndexChanged
+    Private Sub lst_Batch_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lst_Batch.SelectedIndexChanged
         'Every time the user selects another bitmap, this event will be excuted. This will create the preview
         ' Clearing the list fires this too, with no item selected.
         If lst_Batch.SelectedItem Is Nothing Then Exit Sub
@@ -215,7 +215,7 @@ Public Class frm_Main
 
     End Sub
 
-    Private Sub ExitToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles toolstrip_Exit.Click
+    Private Sub toolstrip_Exit_Click(sender As Object, e As EventArgs) Handles toolstrip_Exit.Click
         Me.Close()
     End Sub
 
@@ -284,7 +284,7 @@ Public Class frm_Main
 
     End Sub
 
-    Private Sub btn_LoadVideo_Click(sender As Object, e As EventArgs) Handles toolstrip_LoadVideo.Click
+    Private Sub toolstrip_LoadVideo_Click(sender As Object, e As EventArgs) Handles toolstrip_LoadVideo.Click
 
         'Creating an instance of the process to load ffmpeg
         Dim SplitVideo As New Process
@@ -323,7 +323,7 @@ Public Class frm_Main
                             File.Delete(strFile)
                         Catch
                             MsgBox("Well that didn't help..., closing application", MsgBoxStyle.OkOnly, "Delete error")
-                            ' Close goes through the exit confirmation in Form1_FormClosing. Declined or
+                            ' Close goes through the exit confirmation in frm_Main_FormClosing. Declined or
                             ' not, the load stops here.
                             Me.Close()
                             Cursor = Cursors.Default
