@@ -33,14 +33,14 @@ Public Class frm_Main
         ' loaded yet.
         cmb_XYsize.SelectedIndex = 1
 
-        chk_Delta.checked = False
+        chk_Delta.Checked = False
         chk_CompDelay.Enabled = False
         chk_CompDelay.Checked = False
         chk_DeltaVisualize.Checked = False
         chk_DeltaVisualize.Enabled = False
 
 
-        chk_Green.checked = False
+        chk_Green.Checked = False
 
         'Load data for codebooks 
         clsImgCompression.LoadCodeBookFromFile(Application.StartupPath & "\c64.bin")
@@ -263,20 +263,17 @@ Public Class frm_Main
 
     Private Sub Show_filenames_in_selected_folder()
         'Loop through bitmap files and find out filenames. Save them into the listbox 
-        Dim CBMsequencecount As Integer = 0
         Try
             Dim lstFiles() As String = IO.Directory.GetFiles(dataPath, "*.jpg")
             Array.Sort(lstFiles)
             Dim newFile As String
             lst_Batch.Items.Clear()
             For Each CurFile As String In lstFiles
-                newFile = CurFile
                 ' Strips the folder, leaving the bare file name; it is joined back with dataPath
                 ' and "\" when loading.
-                newFile = Replace(newFile, dataPath, "")
+                newFile = Replace(CurFile, dataPath, "")
                 newFile = Replace(newFile, "\", "")
                 lst_Batch.Items.Add(newFile)
-                CBMsequencecount = CBMsequencecount + 1
             Next
         Catch ex As Exception
             MsgBox("Ehhhmmm, something went wrong...")
@@ -300,12 +297,10 @@ Public Class frm_Main
 
         Cursor = Cursors.WaitCursor
 
-        Dim temperorystring As String
         sourcefilename = Path.GetFileNameWithoutExtension(OpenFileDialog.FileName)
 
         If Directory.Exists(dataPath) Then
             ' Try to delete all files in the data path
-            temperorystring = dataPath
             ' Every file at the top of the data folder is deleted, not only earlier frames.
             If MessageBox.Show("You are about to delete the files in path:" & vbNewLine & dataPath, "Important question", MessageBoxButtons.OKCancel, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Cancel Then
                 Cursor = Cursors.Default
@@ -313,7 +308,7 @@ Public Class frm_Main
             End If
 
             ' go through the files in the temp folder and delete them
-            For Each strFile In Directory.GetFiles(temperorystring, "*.*", SearchOption.TopDirectoryOnly)
+            For Each strFile In Directory.GetFiles(dataPath, "*.*", SearchOption.TopDirectoryOnly)
                 Try
                     File.Delete(strFile)
                 Catch
@@ -348,7 +343,7 @@ Public Class frm_Main
         ' (40x25 gives 320x200). The screen size must therefore be chosen before loading; changing
         ' it later only rescales these frames. The six-digit zero padding keeps names sorting in
         ' frame order.
-        SplitVideo.StartInfo.Arguments = " -i " & "" & """" & OpenFileDialog.FileName & """" & " -vf fps=8 -s " & CBMsizeX * 8 & "x" & CBMsizeY * 8 & " " & """" & dataPath & dataFileVideo & """" & " -hide_banner"
+        SplitVideo.StartInfo.Arguments = " -i " & """" & OpenFileDialog.FileName & """" & " -vf fps=8 -s " & CBMsizeX * 8 & "x" & CBMsizeY * 8 & " " & """" & dataPath & dataFileVideo & """" & " -hide_banner"
 
 
         txt_FFMPEG_output.Text = "Attempting frame extraction, please wait..." & vbNewLine
