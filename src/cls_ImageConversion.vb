@@ -23,8 +23,8 @@ Public Class cls_ImageConversion
     Public Function ToGrayscale(ByVal bmp As Bitmap, ByVal invert As Boolean) As Bitmap
 
         Dim bmpData As System.Drawing.Imaging.BitmapData
-        Dim KillByte As Byte
-        Dim x As Integer
+        Dim GrayByte As Byte
+        Dim bytes As Integer
         Dim Average As Long
         Dim pointer As System.IntPtr
 
@@ -33,11 +33,11 @@ Public Class cls_ImageConversion
 
         bmpData = bmp.LockBits(Rectangle, Imaging.ImageLockMode.ReadWrite, PixelFormat)
         pointer = bmpData.Scan0
-        x = bmpData.Stride * bmp.Height
+        bytes = bmpData.Stride * bmp.Height
 
-        Dim rgbValues(x - 1) As Byte
+        Dim rgbValues(bytes - 1) As Byte
 
-        System.Runtime.InteropServices.Marshal.Copy(pointer, rgbValues, 0, x)
+        System.Runtime.InteropServices.Marshal.Copy(pointer, rgbValues, 0, bytes)
 
         ' Each row is padded to whole 4-byte words, so the pixels of row y start at y * Stride.
         For y As Integer = 0 To bmp.Height - 1
@@ -45,21 +45,21 @@ Public Class cls_ImageConversion
                 ' Rec. 601 luma weights. The sum stays within 0..255, e.g. pure red gives 76.245,
                 ' stored as 76.
                 Average = rgbValues(Counter + 2) * 0.299 + rgbValues(Counter + 1) * 0.587 + rgbValues(Counter + 0) * 0.114
-                KillByte = Convert.ToByte(Average)
+                GrayByte = Convert.ToByte(Average)
                 If invert = True Then
-                    rgbValues(Counter + 2) = 255 - KillByte
-                    rgbValues(Counter + 1) = 255 - KillByte
-                    rgbValues(Counter + 0) = 255 - KillByte
+                    rgbValues(Counter + 2) = 255 - GrayByte
+                    rgbValues(Counter + 1) = 255 - GrayByte
+                    rgbValues(Counter + 0) = 255 - GrayByte
                 Else
-                    rgbValues(Counter + 2) = KillByte
-                    rgbValues(Counter + 1) = KillByte
-                    rgbValues(Counter + 0) = KillByte
+                    rgbValues(Counter + 2) = GrayByte
+                    rgbValues(Counter + 1) = GrayByte
+                    rgbValues(Counter + 0) = GrayByte
                 End If
 
             Next
         Next
 
-        System.Runtime.InteropServices.Marshal.Copy(rgbValues, 0, pointer, x)
+        System.Runtime.InteropServices.Marshal.Copy(rgbValues, 0, pointer, bytes)
         bmp.UnlockBits(bmpData)
 
         Return bmp
@@ -74,7 +74,7 @@ Public Class cls_ImageConversion
         Dim index As Integer
         Dim factor As Integer()
         Dim [error] As Double
-        Dim x As Integer
+        Dim bytes As Integer
         Dim old_color As Byte
         Dim center As Integer
         Dim bottom As Integer
@@ -85,21 +85,21 @@ Public Class cls_ImageConversion
 
         bmpData = bmp.LockBits(Rectangle, Imaging.ImageLockMode.ReadWrite, PixelFormat)
         pointer = bmpData.Scan0
-        x = bmpData.Stride * bmp.Height
+        bytes = bmpData.Stride * bmp.Height
 
-        Dim rgbValues(x - 1) As Byte
+        Dim rgbValues(bytes - 1) As Byte
 
         Dim threshold As Byte = 128
         factor = New Integer(8) {}
 
-        System.Runtime.InteropServices.Marshal.Copy(pointer, rgbValues, 0, x)
+        System.Runtime.InteropServices.Marshal.Copy(pointer, rgbValues, 0, bytes)
 
         center = -3
         For y As Integer = 0 To bmp.Height - 1
-            For xx As Integer = 0 To bmp.Width - 1
+            For x As Integer = 0 To bmp.Width - 1
                 center = center + 3
                 old_color = rgbValues(center)
-                index = CInt(xx \ 8 + y \ 8 * (bmp.Width / 8))
+                index = CInt(x \ 8 + y \ 8 * (bmp.Width / 8))
 
                 If (rgbValues(center)) >= (threshold) Then
                     rgbValues(center + 2) = 255
@@ -116,21 +116,21 @@ Public Class cls_ImageConversion
                 ' grey 100 set to 0 with hardness 16 gives 6.25, adding 43.75 to the right
                 ' neighbour.
                 [error] = (Convert.ToInt16(old_color) - Convert.ToInt16(rgbValues(center))) / (DitherHardness / 2 + 8)
-                If xx + 1 <= bmp.Width - 1 Then
+                If x + 1 <= bmp.Width - 1 Then
                     rgbValues(center + 3) = AddError(rgbValues(center + 3), (7) * [error])
                 End If
                 If y + 1 <= bmp.Height - 1 Then
                     ' Same column one row down. The bottom row passes no error.
                     bottom = center + bmpData.Stride
-                    If xx - 1 >= 0 Then rgbValues(bottom - 3) = AddError(rgbValues(bottom - 3), 3 * [error])
+                    If x - 1 >= 0 Then rgbValues(bottom - 3) = AddError(rgbValues(bottom - 3), 3 * [error])
                     rgbValues(bottom) = AddError(rgbValues(bottom), 5 * [error])
-                    If xx + 1 <= bmp.Width - 1 Then rgbValues(bottom + 3) = AddError(rgbValues(bottom + 3), 1 * [error])
+                    If x + 1 <= bmp.Width - 1 Then rgbValues(bottom + 3) = AddError(rgbValues(bottom + 3), 1 * [error])
                 End If
             Next
             ' Skips the padding at the end of the row.
             center = center + bmpData.Stride - 3 * bmp.Width
         Next
-        System.Runtime.InteropServices.Marshal.Copy(rgbValues, 0, pointer, x)
+        System.Runtime.InteropServices.Marshal.Copy(rgbValues, 0, pointer, bytes)
         bmp.UnlockBits(bmpData)
         Return bmp
     End Function
@@ -153,7 +153,7 @@ Public Class cls_ImageConversion
 
         Dim bmpData As System.Drawing.Imaging.BitmapData
         Dim Bayer As Integer
-        Dim x As Integer
+        Dim bytes As Integer
         Dim pointer As System.IntPtr
         Dim threshold As Byte
 
@@ -161,24 +161,24 @@ Public Class cls_ImageConversion
         Dim Rectangle As Rectangle = New Rectangle(0, 0, bmp.Width, bmp.Height)
         bmpData = bmp.LockBits(Rectangle, Imaging.ImageLockMode.ReadWrite, PixelFormat)
         pointer = bmpData.Scan0
-        x = bmpData.Stride * bmp.Height
-        Dim rgbValues(x - 1) As Byte
+        bytes = bmpData.Stride * bmp.Height
+        Dim rgbValues(bytes - 1) As Byte
         ' Equals Brightness. It must be 0..255 or the Byte assignment throws.
         threshold = 1 + (Brightness - 1)
 
 
-        System.Runtime.InteropServices.Marshal.Copy(pointer, rgbValues, 0, x)
+        System.Runtime.InteropServices.Marshal.Copy(pointer, rgbValues, 0, bytes)
 
         Dim PixelCounter As Integer = 0
 
         For y As Integer = 0 To bmp.Height - 1
-            For xx As Integer = 0 To bmp.Width - 1
+            For x As Integer = 0 To bmp.Width - 1
 
                 ' For any other type, Bayer stays 0 and this becomes plain thresholding.
                 Select Case type
-                    Case 0 : Bayer = CInt(32 * Threshold2x2(((y Mod 2) * 2) + (xx Mod 2)))
-                    Case 1 : Bayer = CInt(8 * Threshold4x4(((y Mod 4) * 4) + (xx Mod 4)))
-                    Case 2 : Bayer = CInt(2 * Threshold8x8(((y Mod 8) * 8) + (xx Mod 8)))
+                    Case 0 : Bayer = CInt(32 * Threshold2x2(((y Mod 2) * 2) + (x Mod 2)))
+                    Case 1 : Bayer = CInt(8 * Threshold4x4(((y Mod 4) * 4) + (x Mod 4)))
+                    Case 2 : Bayer = CInt(2 * Threshold8x8(((y Mod 8) * 8) + (x Mod 8)))
                 End Select
 
                 ' The sum is Integer, so the test itself cannot overflow. The clamp keeps the
@@ -204,7 +204,7 @@ Public Class cls_ImageConversion
             PixelCounter += bmpData.Stride - bmp.Width * 3
         Next
 
-        System.Runtime.InteropServices.Marshal.Copy(rgbValues, 0, pointer, x)
+        System.Runtime.InteropServices.Marshal.Copy(rgbValues, 0, pointer, bytes)
         bmp.UnlockBits(bmpData)
         Return bmp
     End Function
@@ -212,7 +212,7 @@ Public Class cls_ImageConversion
     Public Function ToBW_nodither(ByVal bmp As Bitmap, ByVal Brightness As Integer, ByVal invert As Boolean) As Bitmap
         bmp = ToGrayscale(bmp, invert)
         Dim bmpData As System.Drawing.Imaging.BitmapData
-        Dim x As Integer
+        Dim bytes As Integer
         Dim threshold As Byte
 
         Dim PixelFormat As System.Drawing.Imaging.PixelFormat = System.Drawing.Imaging.PixelFormat.Format24bppRgb
@@ -220,17 +220,17 @@ Public Class cls_ImageConversion
 
         bmpData = bmp.LockBits(Rectangle, Imaging.ImageLockMode.ReadWrite, PixelFormat)
         Dim pointer As System.IntPtr = bmpData.Scan0
-        x = bmpData.Stride * bmp.Height
-        Dim rgbValues(x - 1) As Byte
+        bytes = bmpData.Stride * bmp.Height
+        Dim rgbValues(bytes - 1) As Byte
         ' Equals Brightness, 0..255. A value of 0 turns every pixel white.
         threshold = 1 + (Brightness - 1)
 
-        System.Runtime.InteropServices.Marshal.Copy(pointer, rgbValues, 0, x)
+        System.Runtime.InteropServices.Marshal.Copy(pointer, rgbValues, 0, bytes)
 
         Dim Pixelcounter As Integer = 0
 
         For y As Integer = 0 To bmp.Height - 1
-            For xx As Integer = 0 To bmp.Width - 1
+            For x As Integer = 0 To bmp.Width - 1
                 If (rgbValues(Pixelcounter)) >= (threshold) Then
                     rgbValues(Pixelcounter + 0) = 255
                     rgbValues(Pixelcounter + 1) = 255
@@ -245,7 +245,7 @@ Public Class cls_ImageConversion
             ' Skips the padding at the end of the row.
             Pixelcounter += bmpData.Stride - bmp.Width * 3
         Next
-        System.Runtime.InteropServices.Marshal.Copy(rgbValues, 0, pointer, x)
+        System.Runtime.InteropServices.Marshal.Copy(rgbValues, 0, pointer, bytes)
         bmp.UnlockBits(bmpData)
         Return bmp
     End Function
