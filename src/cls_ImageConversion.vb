@@ -71,8 +71,6 @@ Public Class cls_ImageConversion
         ' diffused. Inversion happens before the threshold.
         bmp = ToGrayscale(bmp, invert)
         Dim bmpData As System.Drawing.Imaging.BitmapData
-        Dim index As Integer
-        Dim factor As Integer()
         Dim [error] As Double
         Dim bytes As Integer
         Dim old_color As Byte
@@ -90,7 +88,6 @@ Public Class cls_ImageConversion
         Dim rgbValues(bytes - 1) As Byte
 
         Dim threshold As Byte = 128
-        factor = New Integer(8) {}
 
         System.Runtime.InteropServices.Marshal.Copy(pointer, rgbValues, 0, bytes)
 
@@ -99,7 +96,6 @@ Public Class cls_ImageConversion
             For x As Integer = 0 To bmp.Width - 1
                 center = center + 3
                 old_color = rgbValues(center)
-                index = CInt(x \ 8 + y \ 8 * (bmp.Width / 8))
 
                 If (rgbValues(center)) >= (threshold) Then
                     rgbValues(center + 2) = 255
@@ -117,7 +113,7 @@ Public Class cls_ImageConversion
                 ' neighbour.
                 [error] = (Convert.ToInt16(old_color) - Convert.ToInt16(rgbValues(center))) / (DitherHardness / 2 + 8)
                 If x + 1 <= bmp.Width - 1 Then
-                    rgbValues(center + 3) = AddError(rgbValues(center + 3), (7) * [error])
+                    rgbValues(center + 3) = AddError(rgbValues(center + 3), 7 * [error])
                 End If
                 If y + 1 <= bmp.Height - 1 Then
                     ' Same column one row down. The bottom row passes no error.
@@ -163,8 +159,8 @@ Public Class cls_ImageConversion
         pointer = bmpData.Scan0
         bytes = bmpData.Stride * bmp.Height
         Dim rgbValues(bytes - 1) As Byte
-        ' Equals Brightness. It must be 0..255 or the Byte assignment throws.
-        threshold = 1 + (Brightness - 1)
+        ' Brightness must be 0..255 or the Byte assignment throws.
+        threshold = Brightness
 
 
         System.Runtime.InteropServices.Marshal.Copy(pointer, rgbValues, 0, bytes)
@@ -176,9 +172,9 @@ Public Class cls_ImageConversion
 
                 ' For any other type, Bayer stays 0 and this becomes plain thresholding.
                 Select Case type
-                    Case 0 : Bayer = CInt(32 * Threshold2x2(((y Mod 2) * 2) + (x Mod 2)))
-                    Case 1 : Bayer = CInt(8 * Threshold4x4(((y Mod 4) * 4) + (x Mod 4)))
-                    Case 2 : Bayer = CInt(2 * Threshold8x8(((y Mod 8) * 8) + (x Mod 8)))
+                    Case 0 : Bayer = 32 * Threshold2x2(((y Mod 2) * 2) + (x Mod 2))
+                    Case 1 : Bayer = 8 * Threshold4x4(((y Mod 4) * 4) + (x Mod 4))
+                    Case 2 : Bayer = 2 * Threshold8x8(((y Mod 8) * 8) + (x Mod 8))
                 End Select
 
                 ' The sum is Integer, so the test itself cannot overflow. The clamp keeps the
@@ -222,8 +218,8 @@ Public Class cls_ImageConversion
         Dim pointer As System.IntPtr = bmpData.Scan0
         bytes = bmpData.Stride * bmp.Height
         Dim rgbValues(bytes - 1) As Byte
-        ' Equals Brightness, 0..255. A value of 0 turns every pixel white.
-        threshold = 1 + (Brightness - 1)
+        ' Brightness is 0..255. A value of 0 turns every pixel white.
+        threshold = Brightness
 
         System.Runtime.InteropServices.Marshal.Copy(pointer, rgbValues, 0, bytes)
 
@@ -264,11 +260,9 @@ Public Class cls_ImageConversion
     ''' Returns a new bitmap, leaving the source untouched.
     ''' </summary>
     Public Function ChangeBrightnessContrast(ByVal bmp As Bitmap, ByVal bright As Integer, ByVal contr As Integer) As Bitmap
-        Dim BRI1 As Single = bright / 100
-        Dim CON1 As Single = contr / 100
         ' convert from 0...100 to the range that this method likes...
-        Dim b As Single = BRI1
-        Dim c As Single = CON1
+        Dim b As Single = bright / 100
+        Dim c As Single = contr / 100
         ' ColorMatrix works on components scaled to 0..1. The diagonal multiplies RGB by contr/100
         ' and the last row adds bright/100. So contr 100 with bright 0 is identity, contr 50
         ' halves every value rather than pulling toward middle grey, and bright 50 adds about 128.
