@@ -31,7 +31,7 @@ Public Class cls_ImageCompression
             file_size = fs.Length
 
             Select Case file_size
-                Case Is = 2048
+                Case 2048
                     fs.Position = 0
                     Using reader As BinaryReader = New BinaryReader(fs)
                         For i As Integer = 0 To 127
@@ -44,7 +44,7 @@ Public Class cls_ImageCompression
                             Next
                         Next
                     End Using
-                Case Is = 4096
+                Case 4096
                     fs.Position = 0
                     Using reader As BinaryReader = New BinaryReader(fs)
                         For i As Integer = 0 To 255
@@ -54,7 +54,7 @@ Public Class cls_ImageCompression
                         Next
                     End Using
                 ' Only the first 4K is read and the rest of the file is ignored.
-                Case Is = 8192
+                Case 8192
                     fs.Position = 0
                     Using reader As BinaryReader = New BinaryReader(fs)
                         For i As Integer = 0 To 255
@@ -88,9 +88,7 @@ Public Class cls_ImageCompression
         Dim ChangeByte As Byte
         Dim tilecnt As Integer = 0
         Dim pixel2check As Integer
-        Dim format As PixelFormat
-        format = PixelFormat.Format24bppRgb
-        bmpdat = bmp.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), ImageLockMode.ReadWrite, format)
+        bmpdat = bmp.LockBits(New Rectangle(0, 0, bmp.Width, bmp.Height), ImageLockMode.ReadWrite, PixelFormat.Format24bppRgb)
         ptr = bmpdat.Scan0
         ptrcnt = (bmp.Width * bmp.Height) * 3
         ReDim RGBData(ptrcnt - 1)
@@ -203,7 +201,7 @@ Public Class cls_ImageCompression
 
         ' This gives 144x144 pixels. Each tile takes 9 pixels, and the ninth column and row are
         ' left unpainted as a grid.
-        preview_bmp = New Bitmap(9 * tilesX, 9 * (256 \ tilesX))
+        preview_bmp = New Bitmap(9 * tilesX, 9 * tilesY)
         preview_pix = New cls_FastPixel(preview_bmp)
 
         preview_pix.Lock()
@@ -232,15 +230,6 @@ Public Class cls_ImageCompression
     End Function
 
     Public Function CompressImage() As Integer
-        Dim src_code(7) As Byte
-        src_code(0) = 128
-        src_code(1) = 64
-        src_code(2) = 32
-        src_code(3) = 16
-        src_code(4) = 8
-        src_code(5) = 4
-        src_code(6) = 2
-        src_code(7) = 1
         Dim matchcnt(256) As Integer
         Dim tmp_matchcnt As Integer
         Dim compbyte As Byte
@@ -426,8 +415,6 @@ Public Class cls_ImageCompression
         Dim tindx As UInt32
         Dim tmp_Same_Cnt As Integer
         Dim SameCount As UInt32 = 0
-        tindx = 0
-        tmp_Same_Cnt = 0
         Dim fs As FileStream
 
         ' Build (gap, tile) pairs for the tiles that differ from the previous frame. The first gap
