@@ -146,7 +146,7 @@ Public Class WavFileForIO
             Dim data(myDataSize - 1) As Byte
             Try
                 reader.Read(data, 0, myDataSize)
-                myData = data.Clone()
+                myData = data
             Catch ex As Exception
                 Return False
             End Try
